@@ -1,0 +1,5 @@
+Namespace MinoLix.Web.UI
+    Public Class BasePage
+        Inherits System.Web.UI.Page
+    End Class
+End Namespace

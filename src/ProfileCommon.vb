@@ -1,0 +1,5 @@
+Namespace EmailTracking
+    Public Class ProfileCommon
+        Inherits System.Web.Profile.ProfileBase
+    End Class
+End Namespace
