@@ -60,9 +60,8 @@ Partial Public Class CydeTec_EmailTracking
                 ' _isBannerTracked is only assigned through the AdImpression setter. If it is
                 ' still False here, the user goes to the error page.
                 If _isBannerTracked Then
-                    ' Any value of "checkbox" other than 1 goes to the mail/fax page. Non-numeric
-                    ' text makes CDbl throw InvalidCastException.
-                    If (CDbl(checkOnline) = 1) Then
+                    ' Any value of "checkbox" other than 1, text too, goes to the mail/fax page.
+                    If (Val(checkOnline) = 1) Then
                         ' With False, Redirect does not end the response or throw
                         ' ThreadAbortException, so the page lifecycle keeps running after this
                         ' call.
