@@ -54,7 +54,7 @@ Partial Public Class CydeTec_EmailTracking
 
         Else
             If pageLoadCount = 0 Then
-                impressionPresenter.AddAdImpression(System.Convert.ToInt16(3), Profile.UserName.ToString(), System.Web.HttpContext.Current.Request.Url.AbsoluteUri, "LORVOZA_Banner.jpg", 1, 0)
+                impressionPresenter.AddAdImpression(3, Profile.UserName, System.Web.HttpContext.Current.Request.Url.AbsoluteUri, "LORVOZA_Banner.jpg", 1, 0)
                 pageLoadCount = 1
                 checkOnline = Request.QueryString("checkbox")
                 ' _isBannerTracked is only assigned through the AdImpression setter. If it is
